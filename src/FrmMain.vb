@@ -1,5 +1,3 @@
-Imports System.IO
-
 Public Class FrmMain
 
     Private Sub FrmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
@@ -36,8 +34,8 @@ Public Class FrmMain
         gmessageStyle = MsgBoxStyle.Exclamation
         btnErr.Enabled = False
         If Not GetFormFileNameList(txtProjectFile.Text) Then Return
-        gdocFolder = Path.Combine(txtGenFolder.Text, gprojectName)
-        gtempdir = Path.Combine(txtGenFolder.Text, gprojectName + ".work")
+        gdocFolder = IO.Path.Combine(txtGenFolder.Text, gprojectName)
+        gtempdir = IO.Path.Combine(txtGenFolder.Text, gprojectName + ".work")
         DeleteDirectory(gtempdir)
         My.Computer.FileSystem.CopyDirectory(gDir, gtempdir)
         For idx As Integer = 0 To memList.Count - 1
@@ -50,7 +48,7 @@ Public Class FrmMain
                 Return
             End If
         Next
-        Dim projectFile As String = Path.Combine(gtempdir, Path.GetFileName(txtProjectFile.Text))
+        Dim projectFile As String = IO.Path.Combine(gtempdir, IO.Path.GetFileName(txtProjectFile.Text))
         If Not GenerateMainForm(gtempdir, gchecklist, cmbCode.Text) Then Return
         If Not UpdateProjectFile(projectFile) Then Return
         If Not CompileProject(projectFile, txtCompiler.Text) Then Return

@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 'The rules by which mdlCommon finds a form class, its end and its constructor.
 Public Class ClassScannerTests
     Private ReadOnly source As String = Path.GetTempFileName()

@@ -1,7 +1,3 @@
-Imports System.Drawing
-Imports System.IO
-Imports Xunit
-
 'The layout run as btnExec starts it, on a copy of the sample project, with the Visual Studio stand-in.
 Public Class LayoutRunTests
     Private ReadOnly genFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())

@@ -4,9 +4,6 @@
 ' package Microsoft.NETFramework.ReferenceAssemblies.net48), writes the build's output and Visual
 ' Studio's summary line to the log in Shift-JIS and, with /runexit after a good build, starts the built
 ' program and waits until it ends. Exit code 0, or 1 when the build failed.
-Imports System.IO
-Imports System.Reflection
-Imports System.Text
 
 Module Program
     Function Main(ByVal args As String()) As Integer
