@@ -9,9 +9,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub btnExec_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExec.Click
-        Me.Cursor = Cursors.WaitCursor
         ExecuteLayout()
-        Me.Cursor = Cursors.Default
         If gMessageList.Count > 0 Then
             MsgBox(String.Join(vbCrLf, gMessageList), gmessageStyle)
         Else
