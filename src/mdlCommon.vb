@@ -52,7 +52,6 @@ Module mdlCommon
                     If nodelist(i).FirstChild.Name.ToUpper = "SUBTYPE" Then
                         If nodelist(i).FirstChild.InnerText.ToUpper = "FORM" Then
                             Dim includeAttr As XmlNode = nodelist(i).Attributes.GetNamedItem("Include")
-                            Dim includeText As String = includeAttr.InnerXml
                             memList.Add(includeAttr.InnerXml)
                         End If
                     End If
@@ -90,15 +89,13 @@ Module mdlCommon
     '---------------------------------------------------------------------
     'プロジェクトをコンパイルする
     '---------------------------------------------------------------------
-    Public Function CompileProject(ByVal pfile As String, ByVal comFolder As String) As Boolean
+    Public Function CompileProject(ByVal pfile As String, ByVal compilerExe As String) As Boolean
         Try
-            Dim com As String = comFolder
             gcompileLogfile = My.Computer.FileSystem.CombinePath(System.IO.Path.GetDirectoryName(pfile), My.Settings.compileLogFile)
             ' Arguments are the quoted project path, compileOption, then /Out with the quoted log
             ' path. The log is written beside the project file.
             Dim option1 As String = """" + pfile + """ " + My.Settings.compileOption + " /Out """ + gcompileLogfile + """"
-            Dim proc As Process = Process.Start(com, option1)
-            Dim procid As Integer = proc.Id
+            Dim proc As Process = Process.Start(compilerExe, option1)
             proc.WaitForExit()
             Dim ECODE As Integer = -1
             ' After WaitForExit, HasExited is true, so ECODE takes the real exit code. A nonzero
@@ -209,7 +206,6 @@ Module mdlCommon
             Dim rep As String
             Dim newdata As String
             Dim beforStartup As String
-            Dim afterStartup As String
             Dim encode As String = My.Settings.projectFileEnocde
             Dim loadProject As Boolean = False  '起動フォームが不明な場合VBプロジェクトの場合 True
             Dim sr As StreamReader = Nothing
@@ -259,11 +255,10 @@ Module mdlCommon
 
             '生成する仲介プログラムの情報をプロジェクト情報に追加する
             org = "<ItemGroup>" + vbCrLf + "<Compile Include="
-            afterStartup = "<ItemGroup>" + vbCrLf + "<Compile Include=""" + My.Settings.mainFormName + ".Designer.vb"">" + vbCrLf +
+            rep = "<ItemGroup>" + vbCrLf + "<Compile Include=""" + My.Settings.mainFormName + ".Designer.vb"">" + vbCrLf +
              "<DependentUpon>" + My.Settings.mainFormName + ".vb</DependentUpon>" + vbCrLf +
             "</Compile>" + vbCrLf + "<Compile Include=""" + My.Settings.mainFormName + ".vb"">" + vbCrLf +
             "<SubType>Form</SubType>" + vbCrLf + "</Compile>" + vbCrLf + "<Compile Include="
-            rep = afterStartup
             ' Replace acts on every occurrence, so the entries go in front of each ItemGroup whose
             ' first item is a Compile element. If no ItemGroup starts that way, nothing is added.
             newdata = orgdata.Replace(org, rep)
