@@ -3,7 +3,7 @@ Imports System.Xml
 
 ''' <summary>
 ''' State passes between steps through these module-level fields. gMessageList collects messages
-''' across calls, and gmessageStyle is raised to Critical whenever an exception is caught.
+''' across calls, and gmessageStyle is raised to Critical whenever an exception is reported.
 ''' </summary>
 Module mdlCommon
     Public memList As New List(Of String)                           '処理対象フォームファイルリスト
@@ -397,7 +397,7 @@ Module mdlCommon
                 ' written that way are no longer wired to their events. Other spacings are left
                 ' untouched.
                 posCode = posCode.Replace("EventArgs) Handles ", "EventArgs) 'Handles ")
-                ' rec2 begins at the line that closes the class, so the injected code always lands
+                ' append2 begins at the line that closes the class, so the injected code always lands
                 ' just before that End Class.
                 Dim astr = posCode + vbCrLf + addData2 + vbCrLf + append2
                 Dim sw As StreamWriter = Nothing
@@ -574,9 +574,9 @@ Module mdlCommon
     Public Function analyzeStatement(ByVal src As String) As String
         src = src.Trim
         If Strings.Left(src, 1) = "'" Then Return String.Empty
-        Dim org As Integer = src.IndexOf("'")
-        If org >= 0 Then
-            src = Strings.Left(src, org).Trim
+        Dim commentPos As Integer = src.IndexOf("'")
+        If commentPos >= 0 Then
+            src = Strings.Left(src, commentPos).Trim
         End If
         ' Lines containing "=" or a double quote after the first character are ignored, so
         ' assignments and string literals are never read as keywords.
@@ -639,13 +639,13 @@ Module mdlCommon
             End If
             Dim orgdata = sr.ReadToEnd
             sr.Close()
-            Dim ClsName = orgdata.IndexOf("Partial Class ")
-            If ClsName >= 0 Then
+            Dim clsStartPos = orgdata.IndexOf("Partial Class ")
+            If clsStartPos >= 0 Then
                 ' For "Partial Class Form1" + CRLF at position 0, clsEndPos is 19 and Mid(…, 15,
                 ' 5) gives "Form1". If no CRLF follows, the length goes negative, Mid throws and
                 ' the function returns False with classname empty.
-                Dim clsEndPos = orgdata.IndexOf(vbCrLf, ClsName + 1)
-                classname = Mid(orgdata, ClsName + "Partial Class ".Length + 1, clsEndPos - ClsName - "Partial Class ".Length)
+                Dim clsEndPos = orgdata.IndexOf(vbCrLf, clsStartPos + 1)
+                classname = Mid(orgdata, clsStartPos + "Partial Class ".Length + 1, clsEndPos - clsStartPos - "Partial Class ".Length)
             End If
             ' A missing or unreadable designer file also ends in the empty Catch, which means
             ' False.
